@@ -1,0 +1,39 @@
+''' <summary>
+''' The import pass (mainFileProcessor.ProcessFiles) on CSV input, and the spec settings it reads.
+''' </summary>
+Public Class ProcessingTests
+
+    ''' <summary>Maps First,Last,DOB,Gender to the client and Test,Date to exp_test.</summary>
+    Friend Shared Function LabSpec(ByVal tf As TestFolder) As CSVSettingsManager
+        Dim csm As CSVSettingsManager = tf.NewSpec("Clinic", "Labs")
+        TestFolder.Map(csm, "csv_setting", "UseHeaderRecord", "1")
+        Dim fields As String() = {"exp_client", "FirstName", "exp_client", "LastName", "exp_client", "DOB", "exp_client", "Gender", "exp_test", "TestDefinition", "exp_test", "TestDate"}
+        For i As Integer = 0 To fields.Length - 1 Step 2
+            TestFolder.Map(csm, fields(i), fields(i + 1), CStr(i \ 2))
+        Next
+        Return csm
+    End Function
+
+    <Fact>
+    Public Sub ProcessFilesTurnsACsvIntoADatabaseWithProviderClientsAndRecords()
+        Using tf As New TestFolder
+            Dim csm As CSVSettingsManager = LabSpec(tf)
+            File.WriteAllText(Path.Combine(csm.SettingsFolder, "labs.csv"), "First,Last,DOB,Gender,Test,Date" & vbCrLf & "Ann,Lee,01/02/1980,F,CD4,03/04/2020" & vbCrLf & "Bob,Ray,05/06/1970,M,VL,07/08/2021" & vbCrLf & "Ann,Lee,01/02/1980,F,VL,09/10/2021" & vbCrLf)
+
+            Assert.Equal(0, mainFileProcessor.instance.ProcessFiles())
+
+            Dim db As New TDI_AccessDBManager(Path.Combine(tf.Root, "Output", "Clinic_labs.mdb"))
+            Assert.Equal("Clinic", db.GetData("Select * from exp_provider", "exp_provider").Tables(0).Rows(0)("prv_name"))
+            Dim clients As DataTable = db.GetData("Select * from exp_client", "exp_client").Tables(0)
+            Assert.Equal(2, clients.Rows.Count)
+            Dim tests As DataTable = db.GetData("Select * from exp_test", "exp_test").Tables(0)
+            Assert.Equal(3, tests.Rows.Count)
+            Dim ann As Object = clients.Select("cln_first_name = 'Ann'")(0)("cln_pk")
+            Assert.Equal(2, tests.Select("tst_cln_fk = '" & ann.ToString & "'").Length)
+            Assert.Equal(New Date(2020, 3, 4), tests.Select("tst_test_definition_code = 'CD4'")(0)("tst_date"))
+            Assert.True(File.Exists(Path.Combine(ConfigManager.CompletedSuccessDirectory, "labs.csv")))
+            Assert.False(File.Exists(Path.Combine(csm.SettingsFolder, "labs.csv")))
+        End Using
+    End Sub
+
+End Class
