@@ -1,9 +1,13 @@
 #!/usr/bin/env bash
 # Builds all five parts and both test projects into bin/, then runs every test under mono
-# (xunit.runner.console, net48) on a virtual display.
-set -euo pipefail
+# (xunit.runner.console, net48) on a virtual display, one test assembly per process.
+set -uo pipefail
 cd "$(dirname "$0")"
-dotnet build CAREWareTranslator.sln -nologo -v q
+dotnet build CAREWareTranslator.sln -nologo -v q || exit 1
 export MONO_IOMAP=all
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
-xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" bin/VBTests.dll bin/CSTests.dll -noshadow -parallel none
+rc=0
+for tests in bin/VBTests.dll bin/CSTests.dll; do
+  xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$tests" -noshadow -parallel none || rc=1
+done
+exit $rc

@@ -115,9 +115,8 @@ namespace CAREWare_DTM
 					System.Net.Mail.SmtpClient smtpClient = new System.Net.Mail.SmtpClient();
 					smtpClient.Host = emailSetup.ServerAddress;
 					smtpClient.EnableSsl = emailSetup.RequiresSSL;
-					// Default credentials apply unless authentication is configured; assigning
-					// Credentials below replaces them.
-					smtpClient.UseDefaultCredentials = true;
+					// Credentials are sent only when authentication is configured: Mono's SmtpClient
+					// has no default (Windows) credentials.
 					if (emailSetup.RequiresAuthentication)
 					{
 						smtpClient.Credentials = new System.Net.NetworkCredential(emailSetup.UserName, emailSetup.Password);
