@@ -117,9 +117,10 @@ Public Class SettingsManager
     End Sub
 
     Function checkForCustomSubformAndVerify(ByVal csvNode As CSVTreeNode) As Boolean
-        ' Each spec folder needs a "Sample File" subfolder. Without it, GetFiles throws and
-        ' loading stops in the catch of SettingsManager_Load.
+        ' A spec added here and never edited has no "Sample File" subfolder yet: it is made, as
+        ' the spec editor makes it, so that GetFiles finds it.
         Dim wDir As String = Path.Combine(csvNode.FilePath, "Sample File")
+        Directory.CreateDirectory(wDir)
         Dim files() As String = System.IO.Directory.GetFiles(wDir, "*.csv")
         Dim mdb As TDI_AccessDBManager = New TDI_AccessDBManager("PDI Template.mdb")
         Dim customSubformFields As List(Of String) = mdb.ListFields("exp_custom_subform")
