@@ -24,7 +24,7 @@ Public Class CSV_Eligibility
 
 	Public Overrides Function RequiredProperties() As List(Of String)
 		Dim Lst As New List(Of String)
-		Lst.AddRange({"EligibilityDate", "YesNoCode", "FundingSource"})
+		Lst.AddRange({"EligibilityDate", "YesNoCode", "FundingSourceCode"})
 		Return Lst
 	End Function
 

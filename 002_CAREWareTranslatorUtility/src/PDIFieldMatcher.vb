@@ -109,8 +109,8 @@ Public Class PDIFieldMatcher
 
     ''' <summary>
     ''' Combo indexes mean different types depending on txtPosition.Text, and they must line up with
-    ''' the two lists in LoadMatchTypeCombo. With "NA", indexes 0 to 3 are Constant, Merge, Split
-    ''' and ROIMatch; otherwise indexes 0 to 2 are Standard, HasAnyValueYesNo and MappedValue. A
+    ''' the two lists in LoadMatchTypeCombo. With "NA", indexes 0 to 2 are Constant, Merge and
+    ''' Split; otherwise indexes 0 to 3 are Standard, HasAnyValueYesNo, MappedValue and ROIMatch. A
     ''' type that is not in the current list falls back to index 0, so setting Split on a form with
     ''' a real position selects Standard.
     ''' </summary>
@@ -131,8 +131,6 @@ Public Class PDIFieldMatcher
                             cmbMatchType.SelectedIndex = 1
                         Case FieldMatchType_.Split
                             cmbMatchType.SelectedIndex = 2
-                        Case FieldMatchType_.ROIMatch
-                            cmbMatchType.SelectedIndex = 3
                         Case Else
                             cmbMatchType.SelectedIndex = 0
                     End Select
@@ -143,6 +141,8 @@ Public Class PDIFieldMatcher
                             cmbMatchType.SelectedIndex = 1
                         Case FieldMatchType_.MappedValue
                             cmbMatchType.SelectedIndex = 2
+                        Case FieldMatchType_.ROIMatch
+                            cmbMatchType.SelectedIndex = 3
                         Case Else
                             cmbMatchType.SelectedIndex = 0
                     End Select
@@ -161,13 +161,13 @@ Public Class PDIFieldMatcher
                         Return FieldMatchType_.Merge
                     Case 2
                         Return FieldMatchType_.Split
-                    Case 3
-                        Return FieldMatchType_.ROIMatch
                     Case Else
                         Return FieldMatchType_.Constant
                 End Select
             Else
                 Select Case cmbMatchType.SelectedIndex
+                    Case 3
+                        Return FieldMatchType_.ROIMatch
                     Case 2
                         Return FieldMatchType_.MappedValue
                     Case 1
@@ -200,8 +200,8 @@ Public Class PDIFieldMatcher
 
         Try
             'retrieve PDI table schema
-            Dim schema As New TDI_AccessDBManager(IO.Path.Combine(Application.StartupPath, "PDITemplate.mdb"))
-            ' The schema comes from PDITemplate.mdb in the application folder. Any failure here is
+            Dim schema As New TDI_AccessDBManager(IO.Path.Combine(Application.StartupPath, TDI_AccessDBManager.PDI_TEMPLATE_FILENAME))
+            ' The schema comes from "PDI Template.mdb" in the application folder. Any failure here is
             ' reported and leaves the list empty.
             mPDISchema = schema.getColumnSchema()
 
@@ -285,8 +285,8 @@ Public Class PDIFieldMatcher
         Try
             If cmbMatchType.SelectedIndex <> -1 Then
 
-                ' Which cases can run depends on txtPosition.Text: with "NA" only Constant, Merge,
-                ' Split and ROIMatch; otherwise only Standard, HasAnyValueYesNo and MappedValue.
+                ' Which cases can run depends on txtPosition.Text: with "NA" only Constant, Merge and
+                ' Split; otherwise only Standard, HasAnyValueYesNo, MappedValue and ROIMatch.
                 ' HasAnyValueYesNo has no case, so the controls keep the state of the previous
                 ' type.
                 Select Case Me.FieldMatchType
@@ -559,9 +559,11 @@ Public Class PDIFieldMatcher
     Public Sub LoadMatchTypeCombo()
 
         If txtPosition.Text = "NA" Then
-            cmbMatchType.DataSource = {"Constant Value", "Merge Values", "Split Values", "Filter Matching Field"}
+            cmbMatchType.DataSource = {"Constant Value", "Merge Values", "Split Values"}
         Else
-            cmbMatchType.DataSource = {"Standard Match", "Has Any Value Yes/No", "Mapped Value"}
+            ' The filter matches a column of the file against the ROI report, so it is offered
+            ' on column rows.
+            cmbMatchType.DataSource = {"Standard Match", "Has Any Value Yes/No", "Mapped Value", "Filter Matching Field"}
         End If
     End Sub
 
@@ -701,14 +703,15 @@ Public Class PDIFieldMatcher
                 End If
 
             ' This is the only type that may save without a template field. When nothing is
-            ' selected, table, field, type and length become "NA".
+            ' selected, the table is left empty, so the column is read by the filter only, and
+            ' field, type and length become "NA".
             Case FieldMatchType_.ROIMatch
                 If txtDefaultValue.Text = "" Then
                     MsgBox("Enter a filter match field", vbOKOnly)
                     txtDefaultValue.Focus()
                     Exit Sub
                 ElseIf ListView1.SelectedItems.Count = 0 Then
-                    tablename = "NA"
+                    tablename = ""
                     fieldname = "NA"
                     fieldType = "NA"
                     fieldLength = "NA"

@@ -294,6 +294,7 @@ Public Class SettingsFileInterface
                     Next
                     lvi = New ListViewItem(New String() {"", pos, field, templateFieldString, RecNumber})
                     lvi.Tag = pdiSetting
+                    lvi.Checked = Not IsNothing(pdiSetting) AndAlso pdiSetting.Required
                     ListView1.Items.Add(lvi)
                     ' Clones are kept so the copies handed to PDIFieldMatcher are not the list's
                     ' own rows.
@@ -307,6 +308,7 @@ Public Class SettingsFileInterface
                     Dim pdiSetting As New CSVSetting(row)
                     Dim lvi As New ListViewItem(New String() {"", "NA", "NA", pdiSetting.PDITemplateFieldString(), pdiSetting.RecNum})
                     lvi.Tag = pdiSetting
+                    lvi.Checked = pdiSetting.Required
                     ListView1.Items.Add(lvi)
                 End If
             Next
