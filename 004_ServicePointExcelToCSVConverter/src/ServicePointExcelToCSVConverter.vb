@@ -1586,7 +1586,7 @@ Public Class ServicePointExcelToCSVConverter
 				mCountyMap.Add("06^SAN DIEGO", "73")
 				mCountyMap.Add("06^SAN FRANCISCO", "75")
 				mCountyMap.Add("06^SAN JOAQUIN", "77")
-				mCountyMap.Add("06^SANLUIS OBISPO", "79")
+				mCountyMap.Add("06^SAN LUIS OBISPO", "79")
 				mCountyMap.Add("06^SAN MATEO", "81")
 				mCountyMap.Add("06^SANTA BARBARA", "83")
 				mCountyMap.Add("06^SANTA CLARA", "85")
