@@ -38,12 +38,17 @@ Namespace Global.System.ServiceProcess
             WaitFor(ServiceControllerStatus.Running)
         End Sub
 
-        ''' <summary>Sends the host SIGTERM (it calls OnStop) and waits, up to 10 s, until it ends.</summary>
+        ''' <summary>
+        ''' Sends the host SIGTERM (it calls OnStop) and waits, up to 10 s, until the service has
+        ''' stopped; then ends the host process if a foreground thread still keeps it alive, so a
+        ''' stopped service leaves no process behind.
+        ''' </summary>
         Public Sub [Stop]()
             Dim pid As Integer = ProcessId()
             If pid <= 0 Then Throw New InvalidOperationException("The service has not been started.")
             Process.Start("kill", pid.ToString).WaitForExit()
             WaitFor(ServiceControllerStatus.Stopped)
+            If Directory.Exists("/proc/" & pid) Then Process.GetProcessById(pid).Kill()
         End Sub
 
         Private Sub WaitFor(ByVal wanted As ServiceControllerStatus)
