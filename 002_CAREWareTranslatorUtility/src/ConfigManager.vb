@@ -57,10 +57,8 @@ Public Class ConfigManager
 
     Public Shared Function GetConfigValue(ByVal key As String, ByVal defaultValue As String) As String
         SyncLock mLock
-            For Each row As DataRow In ConfigDS.Tables(SETTINGS_TABLE).Rows
-                If nzStr(row("Name")) = key Then Return nzStr(row("Value"))
-            Next
-            Return defaultValue
+            Dim row As DataRow = SettingRow(key)
+            Return If(IsNothing(row), defaultValue, nzStr(row("Value")))
         End SyncLock
     End Function
 
@@ -69,19 +67,25 @@ Public Class ConfigManager
     ''' </summary>
     Public Shared Sub SetConfigValue(ByVal key As String, ByVal value As String)
         SyncLock mLock
-            Dim dt As DataTable = ConfigDS.Tables(SETTINGS_TABLE)
-            Dim found As DataRow = Nothing
-            For Each row As DataRow In dt.Rows
-                If nzStr(row("Name")) = key Then found = row
-            Next
-            If IsNothing(found) Then
-                dt.Rows.Add(key, value)
+            Dim row As DataRow = SettingRow(key)
+            If IsNothing(row) Then
+                ConfigDS.Tables(SETTINGS_TABLE).Rows.Add(key, value)
             Else
-                found("Value") = value
+                row("Value") = value
             End If
             ConfigDS.WriteXml(ConfigFilePath, XmlWriteMode.WriteSchema)
         End SyncLock
     End Sub
+
+    ''' <summary>
+    ''' The row of the setting, or Nothing when it is not stored.
+    ''' </summary>
+    Private Shared Function SettingRow(ByVal key As String) As DataRow
+        For Each row As DataRow In ConfigDS.Tables(SETTINGS_TABLE).Rows
+            If nzStr(row("Name")) = key Then Return row
+        Next
+        Return Nothing
+    End Function
 
     ''' <summary>
     ''' Never Nothing: with no stored setup, an empty one.
