@@ -115,7 +115,7 @@ Public Class AllscriptsFileProcessor
             Dim recCollection As New CSVRecordSetCollection
 
             ' Unless SingleOutputFile is set, a previous destination is removed. When it is kept,
-            ' the next-key lookups below continue from the row counts already in that file.
+            ' the next-key lookups below continue from the highest keys already in that file.
             If File.Exists(mDestinationFilePath) AndAlso Not ConfigManager.nzBool(ConfigManager.GetConfigValue("SingleOutputFile", "")) Then
                 File.Delete(mDestinationFilePath)
             End If
@@ -149,8 +149,8 @@ Public Class AllscriptsFileProcessor
                     End If
                 Next
 
-                ' Client keys start at the existing exp_client row count plus one, or at 1 when
-                ' there is no destination file.
+                ' Client keys start after the highest exp_client key, or at 1 when there is no
+                ' destination file.
                 Dim clientCounter As Integer = NextRecordPKFromDatabase("exp_client")
 
                 Dim roiFilterer As CSVROIFilterer = Nothing
@@ -461,16 +461,18 @@ Public Class AllscriptsFileProcessor
     End Function
 
     ''' <summary>
-    ''' The next key is the table's row count plus one. For example, a table with 40 rows gives 41,
-    ''' and a missing destination file gives 1.
+    ''' The next key follows the highest key (the table's first column). For example, a table whose
+    ''' highest key is 40 gives 41, and a missing destination file or an empty table gives 1.
     ''' </summary>
     Private Function NextRecordPKFromDatabase(ByVal pTableName As String) As Integer
         '' for Access DBs _only_
         Dim nextPK As Integer = 0
         If File.Exists(mDestinationFilePath) Then
             Dim DB As New TDI_AccessDBManager(mDestinationFilePath)
-            Dim pkData As DataSet = DB.GetData("SELECT COUNT(*) AS numrecs FROM " & pTableName, pTableName)
-            nextPK = jHelperMethods.nzInt(pkData.Tables(0).Rows(0)("numrecs"), 0)
+            ' The keys are stored as text, so the highest is found as a number here.
+            For Each row As DataRow In DB.GetData("SELECT * FROM " & pTableName, pTableName).Tables(0).Rows
+                nextPK = Math.Max(nextPK, jHelperMethods.nzInt(row(0), 0))
+            Next
         End If
         Return nextPK + 1
     End Function
@@ -480,7 +482,7 @@ Public Class AllscriptsFileProcessor
             mRecordPKs = New Dictionary(Of String, Integer)
         End If
 
-        ' The first request for a table returns the file's row count plus one. Later requests add
+        ' The first request for a table returns the file's highest key plus one. Later requests add
         ' one to the stored value, so keys are unique within a run.
         If Not mRecordPKs.ContainsKey(pTableName) Then
             mRecordPKs(pTableName) = NextRecordPKFromDatabase(pTableName)

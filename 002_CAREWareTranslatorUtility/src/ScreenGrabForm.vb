@@ -46,7 +46,7 @@ Public Class ScreenGrabForm
         Dim curNumber As Integer = 1
         Dim directoryInfo As New System.IO.DirectoryInfo(dirPath)
 
-        For Each foundFile As System.IO.FileInfo In directoryInfo.GetFiles("screengrab*")
+        For Each foundFile As System.IO.FileInfo In directoryInfo.GetFiles("screenGrab*")
             Dim parts() As String = foundFile.Name.Split(New Char() {"_"c})
             If parts.Length > 1 Then
                 Try

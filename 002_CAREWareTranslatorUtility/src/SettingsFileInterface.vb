@@ -235,6 +235,17 @@ Public Class SettingsFileInterface
     End Sub
 
     ''' <summary>
+    ''' Mono's ListView applies a mouse toggle whatever ItemCheck set, so it is undone here.
+    ''' </summary>
+    Private Sub listView1_ItemChecked(sender As Object, e As System.Windows.Forms.ItemCheckedEventArgs) Handles ListView1.ItemChecked
+        If inhibitAutoCheck = True Then
+            inhibitAutoCheck = False
+            e.Item.Checked = Not e.Item.Checked
+            inhibitAutoCheck = True
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Rebuilds the list from the first record of the sample file only, whether that record is a
     ''' header or data. Column positions are zero based.
     ''' </summary>

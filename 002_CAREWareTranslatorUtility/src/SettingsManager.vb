@@ -174,7 +174,7 @@ Public Class SettingsManager
         If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
             If dlg.TextValue = "" Then Return
             ' SelectedNode was set to the right-clicked source node in
-            ' lvSourceFolders_NodeMouseClick, the only place this menu item is offered.
+            ' lvSourceFolders_MouseDown, the only place this menu item is offered.
             Dim parentNode As CSVTreeNode = lvSourceFolders.SelectedNode
             If parentNode.Nodes.ContainsKey(dlg.TextValue) Then
                 MsgBox("CSV Spec already exists")
@@ -206,26 +206,32 @@ Public Class SettingsManager
     End Sub
 
 
-    Private Sub lvSourceFolders_NodeMouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles lvSourceFolders.NodeMouseClick
+    ''' <summary>
+    ''' One strip per node type, filled once: an item can belong to only one strip at a time.
+    ''' </summary>
+    Private mNodeStrips As New Dictionary(Of CSVTreeNode.CSVNodeType_, ContextMenuStrip)
+
+    ' MouseDown, not NodeMouseClick: Mono raises NodeMouseClick after the node's menu has opened.
+    Private Sub lvSourceFolders_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lvSourceFolders.MouseDown
         If e.Button = Windows.Forms.MouseButtons.Right Then
-            ' A new strip is built on every right click. An item can belong to only one strip at a
-            ' time, so adding the shared menu items here moves them out of the strip built on the
-            ' previous click.
-            Dim contextStrip As New ContextMenuStrip
             If IsNothing(lvSourceFolders.GetNodeAt(New Point(e.X, e.Y))) Then Exit Sub
             Dim oSelNode As CSVTreeNode = lvSourceFolders.GetNodeAt(New Point(e.X, e.Y))
             lvSourceFolders.SelectedNode = oSelNode
-            If oSelNode.NodeType = CSVTreeNode.CSVNodeType_.CSVSpec Then
-                contextStrip.Items.Add(EditCSVSpecToolStripMenuItem)
-                contextStrip.Items.Add(DeleteCSVSpecToolStripMenuItem)
-            Else
-                contextStrip.Items.Add(AddCSVSpecToolStripMenuItem)
-                contextStrip.Items.Add(DeleteDataSourceMenuItem)
+            If Not mNodeStrips.ContainsKey(oSelNode.NodeType) Then
+                Dim contextStrip As New ContextMenuStrip
+                If oSelNode.NodeType = CSVTreeNode.CSVNodeType_.CSVSpec Then
+                    contextStrip.Items.Add(EditCSVSpecToolStripMenuItem)
+                    contextStrip.Items.Add(DeleteCSVSpecToolStripMenuItem)
+                Else
+                    contextStrip.Items.Add(AddCSVSpecToolStripMenuItem)
+                    contextStrip.Items.Add(DeleteDataSourceMenuItem)
+                End If
+                mNodeStrips(oSelNode.NodeType) = contextStrip
             End If
 
             ' The node's own strip replaces ContextMenuStrip1 for this node, so "Add Data Source"
             ' shows only when clicking off the nodes.
-            oSelNode.ContextMenuStrip = contextStrip
+            oSelNode.ContextMenuStrip = mNodeStrips(oSelNode.NodeType)
         End If
 
 

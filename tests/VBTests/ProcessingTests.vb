@@ -36,4 +36,26 @@ Public Class ProcessingTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ASecondFileIntoTheSingleOutputDatabaseTakesKeysAfterTheHighest()
+        Using tf As New TestFolder
+            Dim csm As CSVSettingsManager = LabSpec(tf)
+            TestFolder.Map(csm, "exp_medication", "MedicationCode", "6")
+            TestFolder.Map(csm, "exp_medication", "StartDate", "7")
+            ConfigManager.SetConfigValue("SingleOutputFile", "True")
+            Dim header As String = "First,Last,DOB,Gender,Test,Date,Med,Start" & vbCrLf
+            ' Ann's row has no medication: a key is drawn for it, but no record is kept.
+            File.WriteAllText(Path.Combine(csm.SettingsFolder, "one.csv"), header & "Ann,Lee,01/02/1980,F,CD4,03/04/2020,," & vbCrLf & "Bob,Ray,05/06/1970,M,VL,07/08/2021,ABC,07/08/2021" & vbCrLf)
+            mainFileProcessor.instance.ProcessFiles()
+            File.WriteAllText(Path.Combine(csm.SettingsFolder, "two.csv"), header & "Cy,Doe,03/03/1990,M,VL,01/02/2022,XYZ,01/02/2022" & vbCrLf)
+            mainFileProcessor.instance.ProcessFiles()
+
+            Assert.True(File.Exists(Path.Combine(ConfigManager.CompletedSuccessDirectory, "two.csv")))
+            Dim db As New TDI_AccessDBManager(Path.Combine(tf.Root, "Output", "Clinic_FileTranslation.mdb"))
+            Assert.Equal(3, db.GetData("Select * from exp_client", "exp_client").Tables(0).Rows.Count)
+            Dim meds As DataTable = db.GetData("Select * from exp_medication", "exp_medication").Tables(0)
+            Assert.Equal({"ABC", "XYZ"}, meds.Rows.Cast(Of DataRow).Select(Function(r) r("mdc_medication_code").ToString).OrderBy(Function(c) c))
+        End Using
+    End Sub
+
 End Class
