@@ -5,9 +5,11 @@ set -uo pipefail
 cd "$(dirname "$0")"
 dotnet build CAREWareTranslator.sln -nologo -v q || exit 1
 export MONO_IOMAP=all
-runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+# The runner runs from bin/, so that Application.StartupPath is the program's folder, as when it runs.
+cp "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/* bin/
+runner=bin/xunit.console.exe
 rc=0
 for tests in bin/VBTests.dll bin/CSTests.dll; do
-  xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$tests" -noshadow -parallel none || rc=1
+  timeout 900 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$tests" -noshadow -parallel none || rc=1
 done
 exit $rc

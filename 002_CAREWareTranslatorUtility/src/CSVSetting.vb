@@ -35,7 +35,7 @@ Public Class CSVSetting
         Me.MergeValue = row("MergeValue").ToString()
         Me.SplitValue = row("SplitValue").ToString()
         Me.ROIValue = row("ROIValue").ToString()
-        Me.MapFileValue = CStr(row("MapFileValue".ToString()))
+        Me.MapFileValue = row("MapFileValue").ToString()
     End Sub
     Public Sub New(pTableName As String, pElementName As String, pElementPosition As String,
                    pDataType As String, pMaxLength As String, pRequired As Boolean, pRecNum As String, pHasAnyValueYesNo As String)

@@ -1,8 +1,5 @@
 using System;
 using System.IO;
-using System.Net;
-using System.Net.Sockets;
-using System.Text;
 using System.Threading;
 using CAREWare_Translator_Utility;
 using Xunit;
@@ -16,7 +13,7 @@ namespace CSTests
         public void ServiceProcessesEachPassAndMailsTheAlertWhenItStopsOnAnError()
         {
             using (var tf = new TestFolder())
-            using (var smtp = new SmtpListener())
+            using (var smtp = new SmtpServer(25))
             {
                 ConfigManager.SetConfigValue("EmailEnableNotification", "True");
                 var setup = new jEmailSetup { ServerAddress = "127.0.0.1", FromEmail = "dtm@example.org" };
@@ -40,50 +37,10 @@ namespace CSTests
                 Assert.True(loop.Join(10000));
                 Assert.Contains("Stopping service: ", tf.Log);
                 Assert.Contains("Email notification sent", tf.Log);
-                Assert.Contains("Subject: CAREWare_DTMService error", smtp.Received);
-                Assert.Contains("RCPT TO:<admin@example.org>", smtp.Received);
+                var mail = smtp.Received();
+                Assert.Contains("Subject: CAREWare_DTMService error", mail);
+                Assert.Contains("To: admin@example.org", mail);
             }
-        }
-
-        /// <summary>An SMTP server on 127.0.0.1:25 that takes one message and keeps what it was sent.</summary>
-        private sealed class SmtpListener : IDisposable
-        {
-            private readonly TcpListener listener = new TcpListener(IPAddress.Loopback, 25);
-            private readonly StringBuilder received = new StringBuilder();
-            private readonly Thread thread;
-
-            public SmtpListener()
-            {
-                listener.Start();
-                thread = new Thread(Serve) { IsBackground = true };
-                thread.Start();
-            }
-
-            public string Received { get { thread.Join(5000); lock (received) return received.ToString(); } }
-
-            private void Serve()
-            {
-                using (var client = listener.AcceptTcpClient())
-                using (var stream = client.GetStream())
-                using (var reader = new StreamReader(stream))
-                using (var writer = new StreamWriter(stream) { AutoFlush = true, NewLine = "\r\n" })
-                {
-                    writer.WriteLine("220 localhost ready");
-                    bool data = false;
-                    string line;
-                    while ((line = reader.ReadLine()) != null)
-                    {
-                        lock (received) received.AppendLine(line);
-                        if (data) { if (line == ".") { data = false; writer.WriteLine("250 queued"); } continue; }
-                        var verb = line.Split(' ')[0].ToUpperInvariant();
-                        if (verb == "DATA") { data = true; writer.WriteLine("354 go ahead"); }
-                        else if (verb == "QUIT") { writer.WriteLine("221 bye"); break; }
-                        else writer.WriteLine("250 ok");
-                    }
-                }
-            }
-
-            public void Dispose() => listener.Stop();
         }
     }
 }

@@ -3,6 +3,9 @@
 ''' </summary>
 Public Class ProcessingTests
 
+    ''' <summary>A lab file for LabSpec: a header and one row.</summary>
+    Friend Const AnnsLab As String = "First,Last,DOB,Gender,Test,Date" & vbCrLf & "Ann,Lee,01/02/1980,F,CD4,03/04/2020" & vbCrLf
+
     ''' <summary>Maps First,Last,DOB,Gender to the client and Test,Date to exp_test.</summary>
     Friend Shared Function LabSpec(ByVal tf As TestFolder) As CSVSettingsManager
         Dim csm As CSVSettingsManager = tf.NewSpec("Clinic", "Labs")

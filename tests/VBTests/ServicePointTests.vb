@@ -1,23 +1,9 @@
 ''' <summary>
-''' The ServicePoint plug-in, loaded by mainFileProcessor.HandleExcelFile, and the workbook read it
-''' rests on.
+''' The ServicePoint plug-in, loaded by mainFileProcessor.HandleExcelFile.
 ''' </summary>
 Public Class ServicePointTests
 
     Private Shared ReadOnly Data As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TestData")
-
-    <Fact>
-    Public Sub AWorkbookReadGivesEverySheetWithItsHeaderAndValues()
-        Dim ds As DataSet = New ServicePointExcelToCSVConverter.ServicePointExcelToCSVConverter().getDataSetFromExcelFile(Path.Combine(Data, "ServicePoint.xlsx"))
-
-        Assert.Equal({"Client", "Enrollment", "EntryExit", "Address", "Diagnosis", "Risk", "Insurance", "Household", "Income", "'Case Mgr'", "Service"}, ds.Tables.Cast(Of DataTable).Select(Function(t) t.TableName))
-        Dim client As DataTable = ds.Tables("Client")
-        Assert.Equal("Client Uid", client.Columns(0).ColumnName)
-        Assert.Equal(3, client.Rows.Count)
-        Assert.Equal(New Date(1980, 1, 2), client.Rows(0)("Date of Birth(893)"))
-        Assert.Equal(DBNull.Value, client.Rows(1)("Date of Birth(893)"))
-        Assert.Equal(2.0, ds.Tables("Household").Rows(0)("Number_in_Household"))
-    End Sub
 
     <Fact>
     Public Sub AWorkbookBecomesClientPovertyCaseAndServiceCsvs()

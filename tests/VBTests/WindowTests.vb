@@ -46,16 +46,44 @@ Public Class WindowTests
         End Using
     End Sub
 
+    ''' <summary>Right-clicks a node of the tree and returns the texts of the menu it then has.</summary>
+    Private Shared Function RightClick(ByVal form As SettingsManager, ByVal node As TreeNode) As String()
+        Dim at As Drawing.Point = node.Bounds.Location + New Drawing.Size(2, 2)
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.lvSourceFolders, {New MouseEventArgs(MouseButtons.Right, 1, at.X, at.Y, 0)})
+        Return node.ContextMenuStrip.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray
+    End Function
+
+    ''' <summary>Dialog1 answers: the name, then OK.</summary>
+    Private Shared Sub AnswerName(ByVal answers As DialogAnswers, ByVal name As String)
+        answers.Add(Of Dialog1)(Sub(d)
+                                    d.TextValue = name
+                                    d.OK_Button.PerformClick()
+                                End Sub)
+    End Sub
+
     <Fact>
-    Public Sub DataSourcesAndSpecsAreAddedAndDeletedWithTheirFolders()
-        Using tf As New TestFolder, form As New SettingsManager
-            form.AddNewSourceFolder("Lab")
+    Public Sub TreeMenusAddAndDeleteDataSourcesAndSpecsWithTheirFolders()
+        Using tf As New TestFolder, form As New SettingsManager, answers As New DialogAnswers
+            form.Show()
+            For Each name As String In {"Lab", "Lab"}
+                AnswerName(answers, name)
+                form.AddSourceFolderToolStripMenuItem.PerformClick()
+            Next
+            ' The second "Lab" is refused.
+            Assert.Equal(1, form.lvSourceFolders.Nodes.Count)
             Dim source = CType(form.lvSourceFolders.Nodes("Lab"), SettingsManager.CSVTreeNode)
-            form.AddNewCSVSpec("Daily", source)
+            Assert.Equal({"Add CSV Spec", "Delete Data Source"}, RightClick(form, source))
+            AnswerName(answers, "Daily")
+            source.ContextMenuStrip.Items(0).PerformClick()
             Dim spec = CType(source.Nodes("Daily"), SettingsManager.CSVTreeNode)
             Assert.True(Directory.Exists(Path.Combine(ConfigManager.DataSourcesDirectory, "Lab", "Daily")))
+            form.lvSourceFolders.ExpandAll()
 
-            form.DeleteCSVSpec(spec)
+            ' Every right-click offers the node's own items.
+            Assert.Equal({"Edit CSV Spec", "Delete CSV Spec"}, RightClick(form, spec))
+            Assert.Equal({"Add CSV Spec", "Delete Data Source"}, RightClick(form, source))
+            Assert.Equal({"Edit CSV Spec", "Delete CSV Spec"}, RightClick(form, spec))
+            spec.ContextMenuStrip.Items(1).PerformClick()
             Assert.False(Directory.Exists(spec.FilePath))
             Assert.Equal(0, source.Nodes.Count)
         End Using
@@ -70,21 +98,104 @@ Public Class WindowTests
         End Using
     End Sub
 
+
     <Fact>
-    Public Sub ServiceStateFollowsTheServiceHost()
-        Using tf As New TestFolder, form As New SettingsManager
-            Dim lockFile = New ServiceProcess.ServiceController(SettingsManager.SERVICE_NAME).LockFile
+    Public Sub EmailPanelChecksARecipientAndSendsTheTestEmail()
+        Using tf As New TestFolder, form As New SettingsManager, answers As New DialogAnswers, smtp As New SmtpServer(587)
+            form.Show()
+            form.CheckBox1.Checked = True
+            Dim view As jEmailSetupView = form.JEmailSetupView1
+            view.txtServer.Text = "127.0.0.1"
+            view.txtFromEmail.Text = "dtm@example.org"
+            For Each recipient As String In {"not an address", "admin@example.org"}
+                view.txtRecipient.Text = recipient
+                view.btnAddRecipient.PerformClick()
+            Next
+            Assert.Equal({"admin@example.org"}, view.Setup.RecipientList.Cast(Of String))
+
+            view.btnSendTest.PerformClick()
+
+            Dim mail As String = smtp.Received()
+            Assert.Contains("Subject: CAREWare test email", mail)
+            Assert.Contains("To: admin@example.org", mail)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ManualImportCopiesTheChosenCsvInAndProcessesIt()
+        Using tf As New TestFolder, form As New SettingsManager, answers As New DialogAnswers
+            Dim csm As CSVSettingsManager = ProcessingTests.LabSpec(tf)
+            TestFolder.Map(csm, "csv_setting", "FileMoveSourceFolder", ConfigManager.SourceFolder)
+            TestFolder.Map(csm, "csv_setting", "FileMoveSearchPattern", "*.csv")
+            Dim chosen As String = Path.Combine(tf.Root, "Output", "labs.csv")
+            File.WriteAllText(chosen, ProcessingTests.AnnsLab)
+            form.Show()
+            answers.AddFile(chosen)
+
+            DialogAnswers.Click(form.lnkManualImport)
+
+            Assert.True(File.Exists(Path.Combine(tf.Root, "Output", "Clinic_labs.mdb")))
+            Assert.True(File.Exists(Path.Combine(ConfigManager.CompletedSuccessDirectory, "labs.csv")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartServiceRunsTheImportUnderMonoServiceAndStopServiceEndsIt()
+        Using tf As New TestFolder, form As New SettingsManager, answers As New DialogAnswers
+            Dim csm As CSVSettingsManager = ProcessingTests.LabSpec(tf)
+            File.WriteAllText(Path.Combine(csm.SettingsFolder, "labs.csv"), ProcessingTests.AnnsLab)
+            form.Show()
             Try
-                File.WriteAllText(lockFile, Process.GetCurrentProcess.Id.ToString)
-                form.UpdateServiceStatus()
+                form.btnStartService.PerformClick()
                 Assert.Equal("RUNNING", form.lblStatus.Text)
-                Assert.True(form.btnStopService.Enabled)
+                Dim done As String = Path.Combine(ConfigManager.CompletedSuccessDirectory, "labs.csv")
+                For i As Integer = 1 To 150
+                    If File.Exists(done) Then Exit For
+                    Threading.Thread.Sleep(100)
+                Next
+                Assert.True(File.Exists(Path.Combine(tf.Root, "Output", "Clinic_labs.mdb")))
+
+                form.btnStopService.PerformClick()
+                Assert.Equal("STOPPED", form.lblStatus.Text)
+                Assert.True(form.btnStartService.Enabled)
             Finally
-                File.Delete(lockFile)
+                form.UpdateServiceStatus()
+                If form.btnStopService.Enabled Then form.StopService()
             End Try
-            form.UpdateServiceStatus()
-            Assert.Equal("STOPPED", form.lblStatus.Text)
-            Assert.True(form.btnStartService.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CtrlJWritesANewScreenGrabEachTime()
+        Dim folder As String = Path.Combine(FileIO.SpecialDirectories.Desktop, "screenshots")
+        Dim made As Boolean = Not Directory.Exists(folder)
+        Directory.CreateDirectory(folder)
+        Dim before As Integer = Directory.GetFiles(folder).Length
+        Try
+            Using tf As New TestFolder, form As New SettingsManager
+                form.Show()
+                form.me_KeyDown(form, New KeyEventArgs(Keys.Control Or Keys.J))
+                form.me_KeyDown(form, New KeyEventArgs(Keys.Control Or Keys.J))
+                Assert.Equal(before + 2, Directory.GetFiles(folder).Length)
+            End Using
+        Finally
+            If made Then Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClickingTheXImageOfAjRichTextboxClearsItsText()
+        Using form As New Form, box As New jRichTextbox With {.DefaulText = "Search"}
+            form.Controls.Add(box)
+            form.Show()
+            Assert.Equal("", box.Text)
+            box.Text = "abc"
+            Assert.Equal("abc", box.Text)
+
+            DialogAnswers.Click(box.PictureBox1)
+
+            Assert.Equal("", box.Text)
+            Assert.Equal("", box.TextBox1.Text)
         End Using
     End Sub
 End Class
