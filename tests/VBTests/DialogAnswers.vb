@@ -44,8 +44,12 @@ Public Class DialogAnswers
     ''' <summary>Clicks a control that has no PerformClick: a link (its first link) or a picture.</summary>
     Public Shared Sub Click(ByVal ctrl As Control)
         Dim link As LinkLabel = TryCast(ctrl, LinkLabel)
-        Dim args As Object = If(link Is Nothing, EventArgs.Empty, New LinkLabelLinkClickedEventArgs(link.Links(0)))
-        ctrl.GetType.GetMethod(If(link Is Nothing, "OnClick", "OnLinkClicked"), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctrl, {args})
+        If link Is Nothing Then Raise(ctrl, "OnClick", EventArgs.Empty) Else Raise(ctrl, "OnLinkClicked", New LinkLabelLinkClickedEventArgs(link.Links(0)))
+    End Sub
+
+    ''' <summary>Raises a control's event through its protected On... method, as its input would.</summary>
+    Public Shared Sub Raise(ByVal ctrl As Control, ByVal method As String, ByVal args As EventArgs)
+        ctrl.GetType.GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctrl, {args})
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -31,10 +31,9 @@ Public Class SpecTests
                 Assert.Equal(SettingsFileInterface.UnmappedLabel, list.Items(1).SubItems(3).Text)
                 editor.Show()
                 ' A click that toggles a box while the mouse is down on the list is undone.
-                Dim mouse = Sub(name As String) GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(list, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
-                mouse("OnMouseDown")
+                DialogAnswers.Raise(list, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
                 list.Items(0).Checked = False
-                mouse("OnMouseUp")
+                DialogAnswers.Raise(list, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
                 Assert.True(list.Items(0).Checked)
                 editor.Close()
             End Using

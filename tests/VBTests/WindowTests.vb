@@ -49,7 +49,7 @@ Public Class WindowTests
     ''' <summary>Right-clicks a node of the tree and returns the texts of the menu it then has.</summary>
     Private Shared Function RightClick(ByVal form As SettingsManager, ByVal node As TreeNode) As String()
         Dim at As Drawing.Point = node.Bounds.Location + New Drawing.Size(2, 2)
-        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.lvSourceFolders, {New MouseEventArgs(MouseButtons.Right, 1, at.X, at.Y, 0)})
+        DialogAnswers.Raise(form.lvSourceFolders, "OnMouseDown", New MouseEventArgs(MouseButtons.Right, 1, at.X, at.Y, 0))
         Return node.ContextMenuStrip.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text).ToArray
     End Function
 
