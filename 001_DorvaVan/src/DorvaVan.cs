@@ -34,11 +34,10 @@ namespace DorvaVan
             try
             {
                 string connectionString = "";
-                // The extension check is case-sensitive, so ".XLS" or ".XLSX" falls through to the
-                // unknown-extension error.
-                if (Path.GetExtension(fileToProcess) == ".xls")
+                // The extension check ignores case, so ".XLS" or ".XLSX" is read too.
+                if (Path.GetExtension(fileToProcess).ToLower() == ".xls")
                     connectionString = @"Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + fileToProcess + @";Extended Properties=""Excel 8.0;HDR=Yes;""";
-                else if (Path.GetExtension(fileToProcess) == ".xlsx")
+                else if (Path.GetExtension(fileToProcess).ToLower() == ".xlsx")
                     connectionString = @"Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" + fileToProcess + @";Extended Properties=Excel 12.0;";
 
                 if (connectionString == "")
@@ -132,12 +131,12 @@ namespace DorvaVan
                         // patient's fills next to each other. Two lines that match on patient,
                         // DOB, sex, plan and fill date but are split by another row come out as
                         // separate records. The comparison is binary, so case differences count as
-                        // a mismatch.
-                        if (Operators.ConditionalCompareObjectEqual(dr["PATIENT"], lastPatientRow["PATIENT"], false) &&
-                                Operators.ConditionalCompareObjectEqual(dr["DOB"], lastPatientRow["DOB"], false) &&
-                                Operators.ConditionalCompareObjectEqual(dr["SEX"], lastPatientRow["SEX"], false) &&
-                                Operators.ConditionalCompareObjectEqual(dr["PLAN"], lastPatientRow["PLAN"], false) &&
-                                Operators.ConditionalCompareObjectEqual(dr["FILL DATE"], lastPatientRow["FILL DATE"], false))
+                        // a mismatch, and two empty cells (DBNull) match.
+                        if (Equals(dr["PATIENT"], lastPatientRow["PATIENT"]) &&
+                                Equals(dr["DOB"], lastPatientRow["DOB"]) &&
+                                Equals(dr["SEX"], lastPatientRow["SEX"]) &&
+                                Equals(dr["PLAN"], lastPatientRow["PLAN"]) &&
+                                Equals(dr["FILL DATE"], lastPatientRow["FILL DATE"]))
                         {
                             // Blank or DBNull copays count as zero. For example, copays of 5.00,
                             // 2.50 and blank on one fill give 7.5.
@@ -331,14 +330,14 @@ namespace DorvaVan
 
         private string SafeString(string pOriginalValue)
         {
-            // The text NULL becomes an empty field, and any value containing a comma is quoted so
-            // it stays one CSV field.
+            // The text NULL becomes an empty field, and any value containing a comma, a quote or a
+            // line break is quoted, its quotes doubled, so it stays one CSV field.
             if (pOriginalValue.ToUpper() == "NULL")
                 return "";
             else
             {
-                if (pOriginalValue.Contains(","))
-                    return "\"" + pOriginalValue + "\"";
+                if (pOriginalValue.IndexOfAny(new[] { ',', '"', '\r', '\n' }) >= 0)
+                    return "\"" + pOriginalValue.Replace("\"", "\"\"") + "\"";
                 else
                     return pOriginalValue;
             }

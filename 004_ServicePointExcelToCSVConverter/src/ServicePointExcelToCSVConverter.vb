@@ -20,8 +20,8 @@ Public Class ServicePointExcelToCSVConverter
 
 	''' <summary>
 	''' Returns one DataTable per worksheet or named range reported by the provider. Only the
-	''' lowercase extensions ".xls" and ".xlsx" are accepted; any other extension, including an
-	''' uppercase one, throws. Every failure is rethrown with only the message text kept.
+	''' extensions ".xls" and ".xlsx", in any case, are accepted; any other extension
+	''' throws. Every failure is rethrown with only the message text kept.
 	''' </summary>
 	Public Function getDataSetFromExcelFile(fileToProcess As String) As DataSet
 
@@ -33,11 +33,11 @@ Public Class ServicePointExcelToCSVConverter
 		Try
 			sSQL = ""
 
-			If Path.GetExtension(fileToProcess) = ".xls" Then
+			If Path.GetExtension(fileToProcess).ToLower = ".xls" Then
 				' HDR=Yes takes the first row as column names. IMEX=1 reads columns of mixed type
 				' as text.
 				sSQL = "Provider=Microsoft.Jet.OLEDB.4.0;" & "Data Source=" & fileToProcess & ";" & "Extended Properties=" & Chr(34) & "Excel 8.0;" & "HDR=Yes;" & "IMEX=1" & Chr(34)
-			ElseIf Path.GetExtension(fileToProcess) = ".xlsx" Then
+			ElseIf Path.GetExtension(fileToProcess).ToLower = ".xlsx" Then
 				sSQL = "Provider=Microsoft.ACE.OLEDB.12.0;" & "Data Source=" & fileToProcess & ";" & "Extended Properties=Excel 12.0;"
 			End If
 

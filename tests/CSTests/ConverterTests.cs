@@ -34,6 +34,21 @@ namespace CSTests
         }
 
         [Fact]
+        public void DorvaVanMergesFillsWhoseSexCellsAreEmpty()
+        {
+            using (var tf = new TestFolder())
+            {
+                var book = tf.CopyData("DorvaVanBlankSex.xlsx", "in");
+
+                var lines = File.ReadAllLines(new DorvaVan.DorvaVan().CreateCSVFilesFromExcelFile(book)[0]);
+
+                Assert.Equal(3, lines.Length);
+                Assert.EndsWith(",1234567890,1,7.5", lines[1]);
+                Assert.StartsWith("ROE,RICK,", lines[2]);
+            }
+        }
+
+        [Fact]
         public void GalteNiaWorkbookBecomesNdcEnrollmentAndTestCsvs()
         {
             using (var tf = new TestFolder())
@@ -55,6 +70,15 @@ namespace CSTests
                 Assert.Equal(5, tests.Length);
                 Assert.EndsWith(",CD4," + tests[1].Split(',')[6] + ",500", tests[1]);
                 Assert.Contains(",ViralLoad,", tests[2]);
+                // A value holding quotes and a comma stays one field, as the processing reads it.
+                using (var parser = new Microsoft.VisualBasic.FileIO.TextFieldParser(files[0]) { Delimiters = new[] { "," }, HasFieldsEnclosedInQuotes = true })
+                {
+                    parser.ReadFields();
+                    parser.ReadFields();
+                    var fields = parser.ReadFields();
+                    Assert.Equal(ndc[0].Split(',').Length, fields.Length);
+                    Assert.Equal("Said \"no\", twice", fields[6]);
+                }
             }
         }
 

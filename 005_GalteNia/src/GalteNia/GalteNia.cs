@@ -28,7 +28,7 @@ namespace GalteNia
             var cnn = new OleDbConnection();
             string cnnStr = "";
 
-            switch (Path.GetExtension(fileToProcess))
+            switch (Path.GetExtension(fileToProcess).ToLower())
             {
                 case ".xls":
                 // Connection string for Excel 97 or 2003  
@@ -40,7 +40,7 @@ namespace GalteNia
                     break;
             }
 
-            // Extensions are compared with exact case, so ".XLS" or ".Xlsx" ends up here too.
+            // Extensions are compared without regard to case, so ".XLS" or ".Xlsx" is read too.
             if (cnnStr == "")
                 throw new Exception("Unknown Excel file extension: " + Path.GetExtension(fileToProcess));
 
@@ -144,13 +144,13 @@ namespace GalteNia
 
         private string SafeString(string pOriginalValue)
         {
-            // Case-insensitive "NULL" becomes an empty field. A value with a comma is wrapped in
-            // quotes, but quotes already inside the value are not doubled.
+            // Case-insensitive "NULL" becomes an empty field. A value with a comma, a quote or a
+            // line break is wrapped in quotes, and quotes already inside the value are doubled.
             if (pOriginalValue.ToUpper() == "NULL")
                 return "";
 
-            if (pOriginalValue.Contains(","))
-                return "\"" + pOriginalValue + "\"";
+            if (pOriginalValue.IndexOfAny(new[] { ',', '"', '\r', '\n' }) >= 0)
+                return "\"" + pOriginalValue.Replace("\"", "\"\"") + "\"";
 
             return pOriginalValue;
         }
