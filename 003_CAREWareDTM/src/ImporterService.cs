@@ -13,6 +13,9 @@ namespace CAREWare_DTM
 
 		private int mErrorCount;
 
+		// Set by OnStop and cleared by OnStart; the import loop ends after its pass once it is set.
+		private volatile bool mStopping;
+
 		private System.ComponentModel.IContainer components;
 
 		public ImporterService()
@@ -25,7 +28,9 @@ namespace CAREWare_DTM
 		protected override void OnStart(string[] args)
 		{
 			// A foreground thread (IsBackground false) runs the import loop so OnStart can return
-			// to the service control manager at once; the thread alone keeps the process alive.
+			// to the service control manager at once; the thread alone keeps the process alive
+			// until OnStop ends the loop.
+			this.mStopping = false;
 			CAREWare_DTM.ImporterService.mThread = new System.Threading.Thread(new System.Threading.ThreadStart(this.DoServiceStart));
 			CAREWare_DTM.ImporterService.mThread.IsBackground = false;
 			CAREWare_DTM.ImporterService.mThread.Start();
@@ -33,6 +38,7 @@ namespace CAREWare_DTM
 
 		protected override void OnStop()
 		{
+			this.mStopping = true;
 			this.LogEvent("Service stopped.");
 		}
 
@@ -46,7 +52,7 @@ namespace CAREWare_DTM
 				// folder.
 				System.IO.Directory.SetCurrentDirectory(System.AppDomain.CurrentDomain.BaseDirectory);
 				CAREWare_Translator_Utility.jHelperMethods.cultureString = CAREWare_Translator_Utility.ConfigManager.GetConfigValue("cultureSettingsString", "en-US");
-				while (true)
+				while (!this.mStopping)
 				{
 					// Checked before each pass, so at least one pass runs and the limit applies
 					// after the pass that reaches it.
@@ -91,38 +97,40 @@ namespace CAREWare_DTM
 				if (CAREWare_Translator_Utility.jHelperMethods.nzBool(CAREWare_Translator_Utility.ConfigManager.GetConfigValue("EmailEnableNotification", Microsoft.VisualBasic.CompilerServices.Conversions.ToString(false)), false))
 				{
 					CAREWare_Translator_Utility.jEmailSetup emailSetup = CAREWare_Translator_Utility.ConfigManager.GetEmailNotificationSetup();
-					System.Net.Mail.MailMessage message = new System.Net.Mail.MailMessage();
-					message.Subject = emailSubject;
-					message.Body = emailBody;
-					message.From = new System.Net.Mail.MailAddress(emailSetup.FromEmail);
-					System.Collections.IEnumerator enumerator = default(System.Collections.IEnumerator);
-					try
+					using (System.Net.Mail.MailMessage message = new System.Net.Mail.MailMessage())
+					using (System.Net.Mail.SmtpClient smtpClient = new System.Net.Mail.SmtpClient())
 					{
-						enumerator = emailSetup.RecipientList.GetEnumerator();
-						while (enumerator.MoveNext())
+						message.Subject = emailSubject;
+						message.Body = emailBody;
+						message.From = new System.Net.Mail.MailAddress(emailSetup.FromEmail);
+						System.Collections.IEnumerator enumerator = default(System.Collections.IEnumerator);
+						try
 						{
-							string toEmail = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(enumerator.Current);
-							message.To.Add(new System.Net.Mail.MailAddress(toEmail));
+							enumerator = emailSetup.RecipientList.GetEnumerator();
+							while (enumerator.MoveNext())
+							{
+								string toEmail = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(enumerator.Current);
+								message.To.Add(new System.Net.Mail.MailAddress(toEmail));
+							}
 						}
-					}
-					finally
-					{
-						if (enumerator is System.IDisposable)
+						finally
 						{
-							(enumerator as System.IDisposable).Dispose();
+							if (enumerator is System.IDisposable)
+							{
+								(enumerator as System.IDisposable).Dispose();
+							}
 						}
+						smtpClient.Host = emailSetup.ServerAddress;
+						smtpClient.EnableSsl = emailSetup.RequiresSSL;
+						// Credentials are sent only when authentication is configured: Mono's SmtpClient
+						// has no default (Windows) credentials.
+						if (emailSetup.RequiresAuthentication)
+						{
+							smtpClient.Credentials = new System.Net.NetworkCredential(emailSetup.UserName, emailSetup.Password);
+						}
+						smtpClient.Send(message);
+						this.LogEvent("Email notification sent");
 					}
-					System.Net.Mail.SmtpClient smtpClient = new System.Net.Mail.SmtpClient();
-					smtpClient.Host = emailSetup.ServerAddress;
-					smtpClient.EnableSsl = emailSetup.RequiresSSL;
-					// Credentials are sent only when authentication is configured: Mono's SmtpClient
-					// has no default (Windows) credentials.
-					if (emailSetup.RequiresAuthentication)
-					{
-						smtpClient.Credentials = new System.Net.NetworkCredential(emailSetup.UserName, emailSetup.Password);
-					}
-					smtpClient.Send(message);
-					this.LogEvent("Email notification sent");
 				}
 			}
 			catch (System.Exception caughtException)

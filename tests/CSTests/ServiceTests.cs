@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Reflection;
 using System.Threading;
 using CAREWare_Translator_Utility;
 using Xunit;
@@ -40,6 +41,37 @@ namespace CSTests
                 var mail = smtp.Received();
                 Assert.Contains("Subject: CAREWare_DTMService error", mail);
                 Assert.Contains("To: admin@example.org", mail);
+            }
+        }
+
+        /// <summary>Starts and stops the service as the service control manager does.</summary>
+        private class Host : CAREWare_DTM.ImporterService
+        {
+            public void Begin() => OnStart(null);
+            public void End() => OnStop();
+        }
+
+        [Fact]
+        public void StoppingTheServiceEndsItsImportLoop()
+        {
+            using (var tf = new TestFolder())
+            {
+                var host = new Host();
+                host.Begin();
+                var loop = (Thread)typeof(CAREWare_DTM.ImporterService).GetField("mThread", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
+                try
+                {
+                    // Once the loop has logged its start it waits between passes; the log takes one writer at a time.
+                    for (int i = 0; i < 100 && !(Directory.Exists(jEventLogger.LogFileDirectory) && tf.Log.Contains("Service started.")); i++) Thread.Sleep(100);
+                    host.End();
+                    Assert.True(loop.Join(10000));
+                    Assert.Contains("Service stopped.", tf.Log);
+                }
+                finally
+                {
+                    // A loop that goes on must not keep the test process alive.
+                    if (loop.IsAlive) loop.IsBackground = true;
+                }
             }
         }
     }
