@@ -140,7 +140,8 @@ Public Class AllscriptsFileProcessor
                 Dim rowCounter As Integer = 0
                 If GetCSVSetting("UseHeaderRecord") Then
                     rowCounter = 1
-                    Integer.TryParse(GetCSVSetting("NumHeaderRows"), rowCounter)
+                    ' A blank or non-numeric count keeps the one header row.
+                    If Not Integer.TryParse(GetCSVSetting("NumHeaderRows"), rowCounter) Then rowCounter = 1
                 End If
 
                 For hCounter As Integer = 0 To rowCounter - 1
@@ -512,7 +513,7 @@ Public Class AllscriptsFileProcessor
                     End If
                     singleNibbler.SetValue(parsedArray, csvObject)
                 Catch ex As Exception
-                    WriteEvent("Error Setting value: " & ex.Message & " [property=" & singleNibbler.PropertyName & ",pos#=" & singleNibbler.ElementArrayPosition & ",val=" & parsedArray(singleNibbler.ElementArrayPosition) & "]")
+                    WriteEvent("Error Setting value: " & ex.Message & " [property=" & singleNibbler.PropertyName & ",pos#=" & singleNibbler.ElementArrayPosition & ",val=" & If(singleNibbler.ElementArrayPosition < parsedArray.Length, parsedArray(singleNibbler.ElementArrayPosition), "") & "]")
                     Throw ex
                 End Try
             ElseIf TypeOf singleNibbler Is CSVSplitDataNibbler OrElse TypeOf singleNibbler Is CSVConstantDataNibbler Then
@@ -526,7 +527,8 @@ Public Class AllscriptsFileProcessor
                         End If
                     End If
                 Catch ex As Exception
-                    WriteEvent("Error Setting split value: " & ex.Message & " [property=" & singleNibbler.PropertyName & ",pos#=" & singleNibbler.ElementArrayPosition & ",val=" & parsedArray(singleNibbler.ElementArrayPosition) & "]")
+                    ' Split and constant mappings have no column position of their own to show.
+                    WriteEvent("Error Setting split value: " & ex.Message & " [property=" & singleNibbler.PropertyName & ",pos#=" & singleNibbler.ElementArrayPosition & "]")
                     Throw ex
                 End Try
             ElseIf TypeOf singleNibbler Is CSVMergeDataNibbler Then
@@ -551,8 +553,8 @@ Public Class AllscriptsFileProcessor
 
     Public Function AnyFieldsAreConfigured(csvObject As CSV_RecordType, recNum As Integer) As Boolean
         For Each singleNibbler As CSVDataNibbler In mCSM.GetParsers()
-            '' if any single field is on the record, return true
-            If singleNibbler.ElementArrayPosition > -1 Then
+            '' if any single field of this record type and pass is on the record, return true
+            If singleNibbler.ElementArrayPosition > -1 AndAlso singleNibbler.TableName.ToUpper = csvObject.TableName.ToUpper AndAlso singleNibbler.RecNum = recNum.ToString Then
                 Return True
             End If
         Next

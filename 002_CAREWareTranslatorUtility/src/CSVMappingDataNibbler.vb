@@ -28,22 +28,23 @@ Public Class CSVMappingDataNibbler
 
         'read into dictionary
         Try
-            Dim tfp As New FileIO.TextFieldParser(fullMappingFilePath)
-            tfp.Delimiters = New String() {","}
-            tfp.TextFieldType = FileIO.FieldType.Delimited
+            Using tfp As New FileIO.TextFieldParser(fullMappingFilePath)
+                tfp.Delimiters = New String() {","}
+                tfp.TextFieldType = FileIO.FieldType.Delimited
 
-            Dim line
+                Dim line
 
-            'now read values into dictionary
-            While Not tfp.EndOfData
+                'now read values into dictionary
+                While Not tfp.EndOfData
 
-                'store values
-                line = tfp.ReadFields
-                ' Keys are upper-cased so lookups ignore case, and a repeated key keeps its last
-                ' value. A line with fewer than two fields throws and is reported as a read error.
-                mMappings(line(0).toupper) = line(1)
+                    'store values
+                    line = tfp.ReadFields
+                    ' Keys are upper-cased so lookups ignore case, and a repeated key keeps its last
+                    ' value. A line with fewer than two fields throws and is reported as a read error.
+                    mMappings(line(0).toupper) = line(1)
 
-            End While
+                End While
+            End Using
 
         Catch ex As Exception
             ' Only the inner message is kept in the new exception.

@@ -72,7 +72,7 @@
     ''' dictionary lookup throws.
     ''' </summary>
     Public Function GetRecord(ByVal PKValue As String) As CSV_RecordType
-        For Each rec As CSV_RecordType In mRecordList
+        For Each rec As CSV_RecordType In Records
             If rec.GenericValues(PKFieldName).ToString = PKValue Then
                 Return rec
             End If

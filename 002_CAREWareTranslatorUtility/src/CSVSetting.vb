@@ -47,7 +47,7 @@ Public Class CSVSetting
             MaxLength = pMaxLength
             Required = pRequired
             HasAnyValueYesNo = pHasAnyValueYesNo
-            Me.mRecNum = pRecNum
+            Me.RecNum = pRecNum
         Catch ex As Exception
 
         End Try

@@ -347,30 +347,33 @@ Public Class CSVSettingsManager
         SyncLock Me
             Try
                 If Not ds.Tables(0).Columns.Contains("MaxLength") Then
-                    ds.Tables(0).Columns.Add("MaxLength", GetType(String), "-1")
+                    ds.Tables(0).Columns.Add("MaxLength", GetType(String))
                 End If
                 If Not ds.Tables(0).Columns.Contains("DefaultValue") Then
-                    ds.Tables(0).Columns.Add("DefaultValue", GetType(String), "-1")
+                    ds.Tables(0).Columns.Add("DefaultValue", GetType(String))
                 End If
                 If Not ds.Tables(0).Columns.Contains("MergeValue") Then
-                    ds.Tables(0).Columns.Add("MergeValue", GetType(String), "-1")
+                    ds.Tables(0).Columns.Add("MergeValue", GetType(String))
                 End If
                 If Not ds.Tables(0).Columns.Contains("SplitValue") Then
-                    ds.Tables(0).Columns.Add("SplitValue", GetType(String), "-1")
+                    ds.Tables(0).Columns.Add("SplitValue", GetType(String))
                 End If
                 If Not ds.Tables(0).Columns.Contains("ROIValue") Then
-                    ds.Tables(0).Columns.Add("ROIValue", GetType(String), "-1")
+                    ds.Tables(0).Columns.Add("ROIValue", GetType(String))
                 End If
                 If Not ds.Tables(0).Columns.Contains("RecNum") Then
-                    ds.Tables(0).Columns.Add("RecNum", GetType(String), "1")
+                    ds.Tables(0).Columns.Add("RecNum", GetType(String))
                 End If
 
 
                 If Not ds.Tables(0).Columns.Contains("HasAnyValueYesNo") Then
-                    ds.Tables(0).Columns.Add("HasAnyValueYesNo", GetType(String), "-1")
+                    ds.Tables(0).Columns.Add("HasAnyValueYesNo", GetType(String))
                 End If
                 If Not ds.Tables(0).Columns.Contains("MapFileValue") Then
                     ds.Tables(0).Columns.Add("MapFileValue", GetType(String), "")
+                End If
+                If Not ds.Tables(0).Columns.Contains("required") Then
+                    ds.Tables(0).Columns.Add("required", GetType(String))
                 End If
 
                 'Use Header Record

@@ -27,11 +27,11 @@ Public Class CSVSplitDataNibbler
             'split the value
             Dim splitval As String = mSH.GetSplit(value)
 
-            'stip out chars of datatype is number/double
+            'stip out chars of datatype is number/double (a leading minus sign stays)
             If DataType = CSVDataNibbler.DataType_.Double_ OrElse DataType = CSVDataNibbler.DataType_.Integer_ Then
                 Dim s As String = ""
                 For Each c As Char In splitval.ToCharArray
-                    If (c >= "0"c AndAlso c <= "9"c) OrElse c = "."c Then
+                    If (c >= "0"c AndAlso c <= "9"c) OrElse c = "."c OrElse (c = "-"c AndAlso s = "") Then
                         s = s & c
                     End If
                 Next

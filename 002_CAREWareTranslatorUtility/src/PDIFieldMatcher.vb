@@ -84,8 +84,8 @@ Public Class PDIFieldMatcher
         Me.LoadMatchTypeCombo()
         Me.ListView1.ListViewItemSorter = mComparer
         ' SourceFieldSelected is reached through the type, so this subscription keeps a reference
-        ' to this form until a matching RemoveHandler runs. lnkEsc_LinkClicked is where that is
-        ' done.
+        ' to this form until a matching RemoveHandler runs. PDIFieldMatcher_FormClosed is where
+        ' that is done, however the form closes.
         AddHandler SourceFieldSelector.SourceFieldSelected, AddressOf AddRemoveSourceField
     End Sub
 
@@ -259,11 +259,15 @@ Public Class PDIFieldMatcher
                     ListView1.Focus()
                 ElseIf PDIFieldMatchDetail.HasAnyValueYesNo.ToLower = "yes" Then
                     FieldMatchType = FieldMatchType_.HasAnyValueYesNo
+                    selectValue(PDIFieldMatchDetail.TableName, PDIFieldMatchDetail.ElementName)
                 ElseIf PDIFieldMatchDetail.MapFileValue <> "" Then
                     FieldMatchType = FieldMatchType_.MappedValue
                     txtDefaultValue.Text = PDIFieldMatchDetail.MapFileValue
                     selectValue(PDIFieldMatchDetail.TableName, PDIFieldMatchDetail.ElementName)
                     ListView1.Focus()
+                Else
+                    ' A Standard mapping: its template field is selected, so Save keeps it.
+                    selectValue(PDIFieldMatchDetail.TableName, PDIFieldMatchDetail.ElementName)
                 End If
 
 
@@ -393,6 +397,10 @@ Public Class PDIFieldMatcher
 
     End Sub
 
+    Private Sub PDIFieldMatcher_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        RemoveHandler SourceFieldSelector.SourceFieldSelected, AddressOf AddRemoveSourceField
+    End Sub
+
     '#======================================================================================
     '    Event Handler=lnkEsc.LinkClicked
     '#======================================================================================
@@ -511,6 +519,7 @@ Public Class PDIFieldMatcher
             Dim selector As New SourceFieldSelector(mSourceFileItems)
             selector.Location = New Point(Me.Location.X + Button1.Left, Me.Location.Y + lnkEditFields.Top)
             selector.ShowDialog()
+            selector.Dispose()
 
 
         Catch ex As Exception
@@ -810,6 +819,8 @@ Public Class PDIFieldMatcher
                     fieldType = "Integer"
                 Case "3"
                     fieldType = "Long"
+                Case "4"
+                    fieldType = "Single"
             End Select
 
 
@@ -953,6 +964,7 @@ Public Class PDIFieldMatcher
         ' The delimiter changes only when the splitter dialog reports Ok; cancelling keeps the old
         ' value.
         If splitter.Ok Then txtDelimiter.Text = splitter.Rval
+        splitter.Dispose()
 
 
     End Sub

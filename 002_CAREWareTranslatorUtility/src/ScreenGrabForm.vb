@@ -34,6 +34,8 @@ Public Class ScreenGrabForm
                     g.CopyFromScreen(New Drawing.Point(Me.Location.X + 2, Me.Location.Y + 22), New Drawing.Point(0, 0), Me.Size)
                 End If
                 bmp.Save(System.IO.Path.Combine(path, "screenGrab_" & NextScreenGrabNumber(path) & ".jpg"), System.Drawing.Imaging.ImageFormat.Jpeg)
+                g.Dispose()
+                bmp.Dispose()
             End If
         End If
     End Sub
@@ -139,14 +141,17 @@ Public Class ScreenGrabForm
     End Sub
     Public Sub HideDataEntryPanel(ByVal p As Panel)
 
-        ' If Tag is empty, nothing is re-enabled or removed.
+        ' If Tag is empty, as after an earlier hide, nothing is re-enabled or removed.
         If Not IsNothing(p.Tag) Then
             Dim currState As DataEntryPanelStateHolder = CType(p.Tag, DataEntryPanelStateHolder)
             For Each ctrl As Control In currState.DisabledControls
                 ctrl.Enabled = True
             Next
             Me.Controls.Remove(currState.ShadowPanel)
+            currState.ShadowPanel.Dispose()
             currState = Nothing
+            ' The state is used once: a second hide re-enables nothing.
+            p.Tag = Nothing
         End If
 
 

@@ -253,7 +253,7 @@ Public Class SettingsFileInterface
         If mSampleFileName = "" Then
             Exit Sub
         End If
-        Dim s As System.IO.FileStream = New IO.FileStream(System.IO.Path.Combine(mSampleFilePath, mSampleFileName), IO.FileMode.Open)
+        Dim s As System.IO.FileStream = New IO.FileStream(System.IO.Path.Combine(mSampleFilePath, mSampleFileName), IO.FileMode.Open, IO.FileAccess.Read)
         Dim parser As Microsoft.VisualBasic.FileIO.TextFieldParser = New Microsoft.VisualBasic.FileIO.TextFieldParser(s)
         ListView1.Items.Clear()
 
@@ -433,8 +433,8 @@ Public Class SettingsFileInterface
                     bgworker.RunWorkerAsync(f.FileName)
                     busyWindow = New jBusyWindow("Parsing Excel file")
                     busyWindow.ShowDialog()
-                    ' Nothing here means no parse has set the list yet. DoWork leaves the field
-                    ' unchanged when parsing throws.
+                    ' Nothing here means this parse did not set the list: DoWork clears the field
+                    ' first, and leaves it cleared when parsing throws.
                     If Not IsNothing(mParsedFiles) Then
                         Dim fDialog2 As New OpenFileDialog
                         fDialog2.Filter = "CSV Files |*.csv"
@@ -502,6 +502,7 @@ Public Class SettingsFileInterface
     ''' closed.
     ''' </summary>
     Private Sub bgworker_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bgworker.DoWork
+        mParsedFiles = Nothing
         Try
             mParsedFiles = mainFileProcessor.instance.HandleExcelFile(e.Argument)
         Catch ex As Exception
@@ -579,13 +580,6 @@ Public Class SettingsFileInterface
         End If
         row.Item("ElementPosition") = val
         row.Item("DataType") = "String"
-        row.Item("MaxLength") = -1
-        table.Rows.Add(row)
-
-        row = table.NewRow
-        row.Item("TableName") = "csv_setting"
-        row.Item("ElementName") = "DiffDestFolder"
-        row.Item("ElementPosition") = txtDiffDestFolder.Text
         row.Item("MaxLength") = -1
         table.Rows.Add(row)
 

@@ -115,8 +115,9 @@ Public Class SplitterHelper
                 r_val = 4
         End Select
 
-        ' A position past the last element gives an empty string rather than an error.
-        If ele.Length > r_val Then
+        ' A position past the last element, or an unknown one, gives an empty string rather than
+        ' an error.
+        If r_val > -1 AndAlso ele.Length > r_val Then
             Return ele(r_val).Trim
         Else
             Return ""

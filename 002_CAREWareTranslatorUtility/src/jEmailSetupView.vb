@@ -88,31 +88,33 @@ Public Class jEmailSetupView
     End Sub
     Private Sub btnSendTest_Click(sender As System.Object, e As System.EventArgs) Handles btnSendTest.Click
         Try
-            Dim objMessage As New System.Net.Mail.MailMessage
-            objMessage.Subject = "CAREWare test email"
-            objMessage.Body = "This is a test email from the DTM. This email address is configured correctly."
-            ' Any recipient that fails to parse goes to the outer Catch, before the From check. An
-            ' empty list makes Send throw, which is also reported there.
-            For Each sTo As String In Setup.RecipientList
-                objMessage.To.Add(New Net.Mail.MailAddress(sTo))
-            Next
-            Try
-                objMessage.From = New Net.Mail.MailAddress(txtFromEmail.Text)
-            Catch ex As Exception
-                MsgBox("From email is not in a valid email format")
-                txtFromEmail.Focus()
-                Exit Sub
-            End Try
-            Dim mySMTP As New System.Net.Mail.SmtpClient
-            mySMTP.Host = txtServer.Text
-            mySMTP.EnableSsl = chkUseSSL.Checked
-            mySMTP.UseDefaultCredentials = False           '--- We must provide credentials for using SSL with MAILGUN
-            ' The port is always 587; the hidden txtPort box is not read.
-            mySMTP.Port = 587                              '--- MAILGUN uses port 587 and does not seem to provide SMTP on port 25 as expected
-            If chkAuthentication.Checked Then
-                mySMTP.Credentials = New System.Net.NetworkCredential(txtUserName.Text, txtPassword.Text)
-            End If
-            mySMTP.Send(objMessage)
+            Using objMessage As New System.Net.Mail.MailMessage
+                objMessage.Subject = "CAREWare test email"
+                objMessage.Body = "This is a test email from the DTM. This email address is configured correctly."
+                ' Any recipient that fails to parse goes to the outer Catch, before the From check. An
+                ' empty list makes Send throw, which is also reported there.
+                For Each sTo As String In Setup.RecipientList
+                    objMessage.To.Add(New Net.Mail.MailAddress(sTo))
+                Next
+                Try
+                    objMessage.From = New Net.Mail.MailAddress(txtFromEmail.Text)
+                Catch ex As Exception
+                    MsgBox("From email is not in a valid email format")
+                    txtFromEmail.Focus()
+                    Exit Sub
+                End Try
+                Using mySMTP As New System.Net.Mail.SmtpClient
+                    mySMTP.Host = txtServer.Text
+                    mySMTP.EnableSsl = chkUseSSL.Checked
+                    mySMTP.UseDefaultCredentials = False           '--- We must provide credentials for using SSL with MAILGUN
+                    ' The port is always 587; the hidden txtPort box is not read.
+                    mySMTP.Port = 587                              '--- MAILGUN uses port 587 and does not seem to provide SMTP on port 25 as expected
+                    If chkAuthentication.Checked Then
+                        mySMTP.Credentials = New System.Net.NetworkCredential(txtUserName.Text, txtPassword.Text)
+                    End If
+                    mySMTP.Send(objMessage)
+                End Using
+            End Using
             MsgBox("Test email successfully sent")
         Catch ex As Exception
             Dim sMsg As String = ex.Message
@@ -145,8 +147,8 @@ Public Class jEmailSetupView
     End Sub
     Public Function RecipientString() As String
         Dim result As String = ""
-        If Not IsNothing(mRecipientList) Then
-            For Each item As String In mRecipientList
+        If Not IsNothing(Setup.RecipientList) Then
+            For Each item As String In Setup.RecipientList
                 If result <> "" Then result &= ","
                 result &= item
             Next

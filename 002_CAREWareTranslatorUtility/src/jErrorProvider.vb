@@ -25,8 +25,9 @@ Public Class jErrorProvider
     End Sub
 
     Public Overloads Sub SetWarning(ByVal control As Control, ByVal value As String)
-        ' Loaded on every call from CW021.ICO, resolved against the current working directory.
-        MyBase.Icon = New System.Drawing.Icon("CW021.ICO")
+        ' Loaded on the first call from CW021.ICO, resolved against the current working directory.
+        If IsNothing(mWarningIcon) Then mWarningIcon = New System.Drawing.Icon("CW021.ICO")
+        MyBase.Icon = mWarningIcon
         MyBase.BlinkStyle = ErrorBlinkStyle.NeverBlink
         Me.SetIconAlignment(control, ErrorIconAlignment.MiddleRight)
         MyBase.SetError(control, value)

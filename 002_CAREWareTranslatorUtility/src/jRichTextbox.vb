@@ -23,8 +23,8 @@ Public Class jRichTextbox
 
 
     ''' <summary>
-    ''' The placeholder reads as "", and setting "" shows the placeholder. A typed value equal to
-    ''' DefaulText also reads as "".
+    ''' The placeholder reads as "", and setting "" clears the text, as the X image does, and then
+    ''' shows the placeholder. A typed value equal to DefaulText also reads as "".
     ''' </summary>
     Overloads Property Text As String
         Get
@@ -36,7 +36,8 @@ Public Class jRichTextbox
         End Get
         Set(pValue As String)
             If pValue = "" Then
-                TextBox1.Text = DefaulText
+                TextBox1.Text = ""
+                TextBox1_LostFocus(Me, EventArgs.Empty)
             Else
                 TextBox1.Text = pValue
             End If

@@ -112,7 +112,7 @@ Public Class mainFileProcessor
         For Each item In Directory.GetFiles(pToDoDirectory)
             'clear settings file
             If Path.GetFileName(item) <> ConfigManager.SettingsFileName Then
-                If Path.GetExtension(item) = ".xls" OrElse Path.GetExtension(item) = ".xlsx" Then
+                If Path.GetExtension(item).ToLower = ".xls" OrElse Path.GetExtension(item).ToLower = ".xlsx" Then
                     Dim hasErrors As Boolean = IsNothing(HandleExcelFile(item))
                     MoveFile(New FileInfo(item), Path.Combine(IIf(hasErrors, ConfigManager.CompletedErrorsDirectory, ConfigManager.CompletedSuccessDirectory), Path.GetFileName(item)))
                 End If
@@ -151,7 +151,7 @@ Public Class mainFileProcessor
 
 
             ' Workbooks only go through the converter. True means it returned a list.
-            If Path.GetExtension(fileToProcess) = ".xls" OrElse Path.GetExtension(fileToProcess) = ".xlsx" Then
+            If Path.GetExtension(fileToProcess).ToLower = ".xls" OrElse Path.GetExtension(fileToProcess).ToLower = ".xlsx" Then
                 Return Not IsNothing(HandleExcelFile(fileToProcess))
             End If
 

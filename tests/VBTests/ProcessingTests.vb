@@ -21,6 +21,8 @@ Public Class ProcessingTests
     Public Sub ProcessFilesTurnsACsvIntoADatabaseWithProviderClientsAndRecords()
         Using tf As New TestFolder
             Dim csm As CSVSettingsManager = LabSpec(tf)
+            ' A blank header row count still skips the one header row.
+            TestFolder.Map(csm, "csv_setting", "NumHeaderRows", "")
             File.WriteAllText(Path.Combine(csm.SettingsFolder, "labs.csv"), "First,Last,DOB,Gender,Test,Date" & vbCrLf & "Ann,Lee,01/02/1980,F,CD4,03/04/2020" & vbCrLf & "Bob,Ray,05/06/1970,M,VL,07/08/2021" & vbCrLf & "Ann,Lee,01/02/1980,F,VL,09/10/2021" & vbCrLf)
 
             Assert.Equal(0, mainFileProcessor.instance.ProcessFiles())
@@ -36,6 +38,33 @@ Public Class ProcessingTests
             Assert.Equal(New Date(2020, 3, 4), tests.Select("tst_test_definition_code = 'CD4'")(0)("tst_date"))
             Assert.True(File.Exists(Path.Combine(ConfigManager.CompletedSuccessDirectory, "labs.csv")))
             Assert.False(File.Exists(Path.Combine(csm.SettingsFolder, "labs.csv")))
+            Assert.DoesNotContain("Error on line", File.ReadAllText(Directory.GetFiles(jEventLogger.LogFileDirectory)(0)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnOlderSpecWithoutTheNewerColumnsKeepsItsMappingsAndOldStyleSplit()
+        Using tf As New TestFolder
+            Dim folder As String = Path.Combine(ConfigManager.DataSourcesDirectory, "Clinic", "Labs")
+            Directory.CreateDirectory(folder)
+            ' The older layout: no required, DefaultValue, RecNum... columns, and a split written
+            ' as "delimiter^table.element" (column 0 split on "-" into FirstName and LastName).
+            Dim older As New DataTable("DataElementsConfig")
+            For Each column As String In {"TableName", "ElementName", "ElementPosition", "DataType", "MaxLength", "SplitValue"}
+                older.Columns.Add(column)
+            Next
+            older.Rows.Add("exp_client", "FirstName", "0", "String", "-1", "-^exp_client.LastName")
+            older.Rows.Add("exp_client", "Gender", "2", "String", "-1", "")
+            Dim ds As New DataSet
+            ds.Tables.Add(older)
+            ds.WriteXml(Path.Combine(folder, ConfigManager.SettingsFileName), XmlWriteMode.WriteSchema)
+            File.WriteAllText(Path.Combine(folder, "labs.csv"), "Ann-Lee,01/02/1980,F" & vbCrLf)
+
+            mainFileProcessor.instance.ProcessFiles()
+
+            Dim db As New TDI_AccessDBManager(Path.Combine(tf.Root, "Output", "Clinic_labs.mdb"))
+            Dim ann As DataRow = db.GetData("Select * from exp_client", "exp_client").Tables(0).Rows(0)
+            Assert.Equal({"Ann", "Lee", "F"}, {ann("cln_first_name"), ann("cln_last_name"), ann("cln_gender")})
         End Using
     End Sub
 

@@ -196,6 +196,16 @@ Public Class WindowTests
 
             Assert.Equal("", box.Text)
             Assert.Equal("", box.TextBox1.Text)
+
+            ' Setting Text to "" clears typed text as the X does, and the placeholder shows.
+            box.Text = "xyz"
+            Dim changes As Integer = 0
+            AddHandler box.TextChanged, Sub(s, e) changes += 1
+            box.Text = ""
+            Assert.Equal(1, changes)
+            Assert.Equal("Search", box.TextBox1.Text)
+            Assert.True(box.TextBox1.Font.Italic)
+            Assert.Null(box.PictureBox1.Image)
         End Using
     End Sub
 End Class
