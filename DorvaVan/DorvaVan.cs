@@ -262,13 +262,11 @@ namespace DorvaVan
 
         public string ParseLastName(string PatientName)
         {
-            {
-                string[] tmp = PatientName.Split(',');
-                if (tmp.Length != 2)
-                    throw new Exception("Incorrect PatientName format for patient: " + PatientName);
+            string[] tmp = PatientName.Split(',');
+            if (tmp.Length != 2)
+                throw new Exception("Incorrect PatientName format for patient: " + PatientName);
 
-                return tmp[0].Trim();
-            }
+            return tmp[0].Trim();
         }
 
         private List<string> GetFileColumns(DataSet ds)
