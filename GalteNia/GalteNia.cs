@@ -69,8 +69,8 @@ namespace GalteNia
 
                 var query = "select * from [" + sheetName + "]";
 
-                var adapter = new OleDbCommand(query, cnn);
-                var da = new OleDbDataAdapter(adapter);
+                var cmd = new OleDbCommand(query, cnn);
+                var da = new OleDbDataAdapter(cmd);
                 var ds = new DataSet();
                 da.Fill(ds);
 
