@@ -1,13 +1,18 @@
+using System;
+using System.Net.Mail;
+using System.ServiceProcess;
+using System.Threading;
+using CAREWare_Translator_Utility;
+
 namespace CAREWare_DTM
 {
-	[Microsoft.VisualBasic.CompilerServices.DesignerGenerated()]
-	public class ImporterService : System.ServiceProcess.ServiceBase
+	public class ImporterService : ServiceBase
 	{
 		private const string DEFAULT_PROVIDER_ID = "Allscripts_Export";
 
 		private const int MAX_ERROR_COUNT = 10;
 
-		private static System.Threading.Thread mThread;
+		private static Thread mThread;
 
 		private bool mHasNewFile;
 
@@ -31,9 +36,9 @@ namespace CAREWare_DTM
 			// to the service control manager at once; the thread alone keeps the process alive
 			// until OnStop ends the loop.
 			this.mStopping = false;
-			CAREWare_DTM.ImporterService.mThread = new System.Threading.Thread(new System.Threading.ThreadStart(this.DoServiceStart));
-			CAREWare_DTM.ImporterService.mThread.IsBackground = false;
-			CAREWare_DTM.ImporterService.mThread.Start();
+			mThread = new Thread(this.DoServiceStart);
+			mThread.IsBackground = false;
+			mThread.Start();
 		}
 
 		protected override void OnStop()
@@ -50,8 +55,8 @@ namespace CAREWare_DTM
 				// A service starts with the system directory as its current directory, so relative
 				// paths used by the processor only resolve after switching to the executable's
 				// folder.
-				System.IO.Directory.SetCurrentDirectory(System.AppDomain.CurrentDomain.BaseDirectory);
-				CAREWare_Translator_Utility.jHelperMethods.cultureString = CAREWare_Translator_Utility.ConfigManager.GetConfigValue("cultureSettingsString", "en-US");
+				System.IO.Directory.SetCurrentDirectory(AppDomain.CurrentDomain.BaseDirectory);
+				jHelperMethods.cultureString = ConfigManager.GetConfigValue("cultureSettingsString", "en-US");
 				while (!this.mStopping)
 				{
 					// Checked before each pass, so at least one pass runs and the limit applies
@@ -66,26 +71,23 @@ namespace CAREWare_DTM
 					// MAX_ERROR_COUNT (10), e.g. passes returning 4, 3, 3. checked makes an
 					// overflowing sum throw, which the catch below handles like any other fatal
 					// error.
-					this.mErrorCount = checked(this.mErrorCount + CAREWare_Translator_Utility.mainFileProcessor.instance.ProcessFiles());
-					System.Threading.Thread.Sleep(3000);
+					this.mErrorCount = checked(this.mErrorCount + mainFileProcessor.instance.ProcessFiles());
+					Thread.Sleep(3000);
 				}
 			}
-			catch (System.Exception caughtException)
+			catch (Exception ex)
 			{
-				Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(caughtException);
-				System.Exception ex = caughtException;
 				this.LogEvent("Stopping service: " + ex.Message);
 				// Email failures are caught and logged inside SendEmailNotification, so Stop is
 				// still reached.
 				this.SendEmailNotification("CAREWare_DTMService error", "The utility was stopped due to an error. See event log for error details.");
 				this.Stop();
-				Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
 			}
 		}
 
 		public void LogEvent(string pMessage)
 		{
-			CAREWare_Translator_Utility.jEventLogger.LogEvent(pMessage);
+			jEventLogger.LogEvent(pMessage);
 		}
 
 		public void SendEmailNotification(string emailSubject, string emailBody)
@@ -94,31 +96,18 @@ namespace CAREWare_DTM
 			{
 				// Notification is off unless the config value parses as true; a missing key falls
 				// back to "False".
-				if (CAREWare_Translator_Utility.jHelperMethods.nzBool(CAREWare_Translator_Utility.ConfigManager.GetConfigValue("EmailEnableNotification", Microsoft.VisualBasic.CompilerServices.Conversions.ToString(false)), false))
+				if (jHelperMethods.nzBool(ConfigManager.GetConfigValue("EmailEnableNotification", bool.FalseString), false))
 				{
-					CAREWare_Translator_Utility.jEmailSetup emailSetup = CAREWare_Translator_Utility.ConfigManager.GetEmailNotificationSetup();
-					using (System.Net.Mail.MailMessage message = new System.Net.Mail.MailMessage())
-					using (System.Net.Mail.SmtpClient smtpClient = new System.Net.Mail.SmtpClient())
+					jEmailSetup emailSetup = ConfigManager.GetEmailNotificationSetup();
+					using (MailMessage message = new MailMessage())
+					using (SmtpClient smtpClient = new SmtpClient())
 					{
 						message.Subject = emailSubject;
 						message.Body = emailBody;
-						message.From = new System.Net.Mail.MailAddress(emailSetup.FromEmail);
-						System.Collections.IEnumerator enumerator = default(System.Collections.IEnumerator);
-						try
+						message.From = new MailAddress(emailSetup.FromEmail);
+						foreach (string toEmail in emailSetup.RecipientList)
 						{
-							enumerator = emailSetup.RecipientList.GetEnumerator();
-							while (enumerator.MoveNext())
-							{
-								string toEmail = Microsoft.VisualBasic.CompilerServices.Conversions.ToString(enumerator.Current);
-								message.To.Add(new System.Net.Mail.MailAddress(toEmail));
-							}
-						}
-						finally
-						{
-							if (enumerator is System.IDisposable)
-							{
-								(enumerator as System.IDisposable).Dispose();
-							}
+							message.To.Add(new MailAddress(toEmail));
 						}
 						smtpClient.Host = emailSetup.ServerAddress;
 						smtpClient.EnableSsl = emailSetup.RequiresSSL;
@@ -133,12 +122,9 @@ namespace CAREWare_DTM
 					}
 				}
 			}
-			catch (System.Exception caughtException)
+			catch (Exception ex)
 			{
-				Microsoft.VisualBasic.CompilerServices.ProjectData.SetProjectError(caughtException);
-				System.Exception ex = caughtException;
 				this.LogEvent("Error sending email notification: " + ex.Message);
-				Microsoft.VisualBasic.CompilerServices.ProjectData.ClearProjectError();
 			}
 		}
 
@@ -158,24 +144,23 @@ namespace CAREWare_DTM
 			}
 		}
 
-		[System.MTAThread()]
+		[MTAThread()]
 		[System.Diagnostics.DebuggerNonUserCode()]
 		public static void Main()
 		{
 			// When run from a console there is no service control manager, so the loop runs
 			// directly on the calling thread and blocks Main until it exits.
-			bool userInteractive = System.Environment.UserInteractive;
-			if (userInteractive)
+			if (Environment.UserInteractive)
 			{
-				new CAREWare_DTM.ImporterService().DoServiceStart();
+				new ImporterService().DoServiceStart();
 			}
 			else
 			{
-				System.ServiceProcess.ServiceBase[] ServicesToRun = new System.ServiceProcess.ServiceBase[]
+				ServiceBase[] ServicesToRun = new ServiceBase[]
 				{
-					new CAREWare_DTM.ImporterService()
+					new ImporterService()
 				};
-				System.ServiceProcess.ServiceBase.Run(ServicesToRun);
+				ServiceBase.Run(ServicesToRun);
 			}
 		}
 
