@@ -120,7 +120,7 @@ Public Class ServicePointExcelToCSVConverter
 			dsExcelData = getDataSetFromExcelFile(fileToProcess)
 
 			'	Get a list of incomplete Client records
-			Dim lstDuplicates As List(Of DataRow) = New List(Of DataRow)
+			Dim lstIncompleteClients As List(Of DataRow) = New List(Of DataRow)
 			For Each drClient As DataRow In dsExcelData.Tables("Client").Rows
 				'	Read until we hit a blank row
 				If nzStr(drClient("Client UID"), "") = "" Then Exit For
@@ -129,15 +129,15 @@ Public Class ServicePointExcelToCSVConverter
 				Try
 					' If the check itself throws, for example because a column is missing, the row
 					' is kept.
-					If Not requiredFieldsCompleted(drClient) Then lstDuplicates.Add(drClient)
+					If Not requiredFieldsCompleted(drClient) Then lstIncompleteClients.Add(drClient)
 				Catch ex As Exception
 					'	Unable to test this Client record
 				End Try
 			Next
 			' Rows are removed after the scan, because removing them inside the For Each over Rows
 			' would break the enumeration.
-			For Each drDuplicate In lstDuplicates
-				dsExcelData.Tables("Client").Rows.Remove(drDuplicate)
+			For Each drIncompleteClient In lstIncompleteClients
+				dsExcelData.Tables("Client").Rows.Remove(drIncompleteClient)
 			Next
 
 			'	Go through the Excel file and make any column value code conversions, new table definitions, etc.
