@@ -198,124 +198,124 @@ Public Class AllscriptsFileProcessor
                                 ' A throwaway instance is built only to read its
                                 ' RequiredProperties.
                                 If AnyRequiredFieldsAreConfigured(New CSV_AnnualReview(""), recNumber) Then
-                                    Dim this1 As New CSV_AnnualReview(NextRecordPK(recCollection, "exp_annual_review", recNumber))
-                                    this1.ClientFK = thisClient.PK
+                                    Dim thisRecord As New CSV_AnnualReview(NextRecordPK(recCollection, "exp_annual_review", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
                                     ' SetValues returns False when no mapped, split or merge value
                                     ' is non-blank. Such records are not added.
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_Diagnosis(""), recNumber) Then
-                                    Dim this1 As New CSV_Diagnosis(NextRecordPK(recCollection, "exp_diagnosis", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_Diagnosis(NextRecordPK(recCollection, "exp_diagnosis", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_Immunization(""), recNumber) Then
-                                    Dim this1 As New CSV_Immunization(NextRecordPK(recCollection, "exp_immunization", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_Immunization(NextRecordPK(recCollection, "exp_immunization", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_Medication(""), recNumber) Then
-                                    Dim this1 As New CSV_Medication(NextRecordPK(recCollection, "exp_medication", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_Medication(NextRecordPK(recCollection, "exp_medication", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_Test(""), recNumber) Then
-                                    Dim this1 As New CSV_Test(NextRecordPK(recCollection, "exp_test", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_Test(NextRecordPK(recCollection, "exp_test", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_Appointment(""), recNumber) Then
-                                    Dim this1 As New CSV_Appointment(NextRecordPK(recCollection, "exp_appointment", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_Appointment(NextRecordPK(recCollection, "exp_appointment", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_Pregnancy(""), recNumber) Then
-                                    Dim this1 As New CSV_Pregnancy(NextRecordPK(recCollection, "exp_pregnancy", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_Pregnancy(NextRecordPK(recCollection, "exp_pregnancy", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_Service(""), recNumber) Then
-                                    Dim this1 As New CSV_Service(NextRecordPK(recCollection, "exp_service", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_Service(NextRecordPK(recCollection, "exp_service", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_VitalSign(""), recNumber) Then
-                                    Dim this1 As New CSV_VitalSign(NextRecordPK(recCollection, "exp_vital_sign", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_VitalSign(NextRecordPK(recCollection, "exp_vital_sign", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_DrugPayment(""), recNumber) Then
-                                    Dim this1 As New CSV_DrugPayment(NextRecordPK(recCollection, "exp_drug_payment", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_DrugPayment(NextRecordPK(recCollection, "exp_drug_payment", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_AdapEnrollmentHistory(""), recNumber) Then
-                                    Dim this1 As New CSV_AdapEnrollmentHistory(NextRecordPK(recCollection, "exp_adap_enrollment_history", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_AdapEnrollmentHistory(NextRecordPK(recCollection, "exp_adap_enrollment_history", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_PovertyLevelAssessment(""), recNumber) Then
-                                    Dim this1 As New CSV_PovertyLevelAssessment(NextRecordPK(recCollection, "exp_poverty_level_assessment", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_PovertyLevelAssessment(NextRecordPK(recCollection, "exp_poverty_level_assessment", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_InsuranceAssessment(""), recNumber) Then
-                                    Dim this1 As New CSV_InsuranceAssessment(NextRecordPK(recCollection, "exp_insurance_assessment", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_InsuranceAssessment(NextRecordPK(recCollection, "exp_insurance_assessment", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_Referral(""), recNumber) Then
-                                    Dim this1 As New CSV_Referral(NextRecordPK(recCollection, "exp_referral", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_Referral(NextRecordPK(recCollection, "exp_referral", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_CustomSubform(""), recNumber) Then
-                                    Dim this1 As New CSV_CustomSubform(NextRecordPK(recCollection, "exp_custom_subform", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_CustomSubform(NextRecordPK(recCollection, "exp_custom_subform", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_Eligibility(""), recNumber) Then
-                                    Dim this1 As New CSV_Eligibility(NextRecordPK(recCollection, "exp_eligibility", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_Eligibility(NextRecordPK(recCollection, "exp_eligibility", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                                 If AnyRequiredFieldsAreConfigured(New CSV_CaseNotes(""), recNumber) Then
-                                    Dim this1 As New CSV_CaseNotes(NextRecordPK(recCollection, "exp_case_note", recNumber))
-                                    this1.ClientFK = thisClient.PK
-                                    If SetValues(currentRow, this1, recNumber) Then
-                                        recCollection.AddRecord(this1, recNumber)
+                                    Dim thisRecord As New CSV_CaseNotes(NextRecordPK(recCollection, "exp_case_note", recNumber))
+                                    thisRecord.ClientFK = thisClient.PK
+                                    If SetValues(currentRow, thisRecord, recNumber) Then
+                                        recCollection.AddRecord(thisRecord, recNumber)
                                     End If
                                 End If
                             Next

@@ -42,13 +42,13 @@ Public Class CSVMergeDataNibbler
             ' Each entry is converted to an integer implicitly, so an entry that is not a number
             ' throws.
             Dim pos As Integer = ep.Trim
-            Dim retripled As String = GetValue(parsedArray, pos)
+            Dim columnValue As String = GetValue(parsedArray, pos)
             ' Empty and NULL columns are skipped, so they add no extra space.
-            If retripled <> "" AndAlso retripled.ToUpper <> "NULL" Then
+            If columnValue <> "" AndAlso columnValue.ToUpper <> "NULL" Then
                 If val = "" Then
-                    val = retripled
+                    val = columnValue
                 Else
-                    val &= " " & retripled
+                    val &= " " & columnValue
                 End If
             End If
         Next

@@ -55,7 +55,7 @@ Public Class CSVSetting
 
     Public Function PDITemplateFieldString() As String
         If ElementPosition = "-1" Then
-            Return "<Double Click To Set>"
+            Return SettingsFileInterface.UnmappedLabel
         Else
             Dim pre As String = ""
             ' An "NA" position takes only one label, chosen in the order Split, Constant, Merge,

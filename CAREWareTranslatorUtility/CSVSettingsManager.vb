@@ -1,6 +1,5 @@
 Imports ExcelToCSVConverter
 Imports System.IO
-Imports jlib.functions
 Imports System.Data.SqlClient
 
 

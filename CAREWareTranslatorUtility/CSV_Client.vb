@@ -48,7 +48,7 @@
     Private mFirstARTDate As Date = Nothing
     Private mPreARTReason As String = ""
     Private mMedAllergies As String = ""
-    Private Mnotes As String = ""
+    Private mNotes As String = ""
     Private mEUCI As String = ""
     Private mADAPAppDate As Date = Nothing
 
@@ -524,10 +524,10 @@
 
     Public Property Notes() As String
         Get
-            Return Mnotes
+            Return mNotes
         End Get
         Set(ByVal Value As String)
-            Mnotes = Value
+            mNotes = Value
         End Set
     End Property
 

@@ -3,7 +3,7 @@ Public Class CSV_DrugPayment
 	Inherits CSV_RecordType
 
 	Private mNDC As String = ""
-	Private mDugPaymentDate As DateTime = DateTime.MinValue
+	Private mDrugPaymentDate As DateTime = DateTime.MinValue
 	''' <summary>
 	''' Quantity, total, dispense fee and duration all start at Double.MinValue. That keeps 0 a real
 	''' value, and an unset one can only be spotted by checking against MinValue.
@@ -51,10 +51,10 @@ Public Class CSV_DrugPayment
 
 	Public Property DrugPaymentDate As DateTime
 		Get
-			Return mDugPaymentDate
+			Return mDrugPaymentDate
 		End Get
 		Set(value As DateTime)
-			mDugPaymentDate = value
+			mDrugPaymentDate = value
 		End Set
 	End Property
 

@@ -105,11 +105,9 @@ Public Class ScreenGrabForm
     ''' Centres against the outer form size. A 600x400 form with a 200x100 panel gives (200, 150).
     ''' </summary>
     Public Function CenterLocationForPanel(ByVal p As Panel) As Point
-        Dim d As Drawing.Point
-        Dim time5 As Integer = CInt((Me.Width - CInt(p.Width)) / 2)
-        Dim time6 As Integer = CInt((Me.Height - CInt(p.Height)) / 2)
-        d = New Drawing.Point(time5, time6)
-        Return d
+        Dim x As Integer = CInt((Me.Width - p.Width) / 2)
+        Dim y As Integer = CInt((Me.Height - p.Height) / 2)
+        Return New Drawing.Point(x, y)
     End Function
     Public Sub ShowDataEntryPanel(ByVal p As Panel)
         Dim currState As New DataEntryPanelStateHolder

@@ -191,7 +191,6 @@ Public Class SettingsFileInterface
 
     Private Sub ClearMappingToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles ClearMappingToolStripMenuItem.Click
         ' A single selection is required; with none the handler returns without changes.
-        Dim delStyldItem As Boolean = True
         If ListView1.SelectedItems.Count = 0 Then
             Exit Sub
         End If

@@ -122,7 +122,7 @@ Public Class SettingsManager
         Dim wDir As String = Path.Combine(csvNode.FilePath, "Sample File")
         Directory.CreateDirectory(wDir)
         Dim files() As String = System.IO.Directory.GetFiles(wDir, "*.csv")
-        Dim mdb As TDI_AccessDBManager = New TDI_AccessDBManager("PDI Template.mdb")
+        Dim mdb As TDI_AccessDBManager = New TDI_AccessDBManager(TDI_AccessDBManager.PDI_TEMPLATE_FILENAME)
         Dim customSubformFields As List(Of String) = mdb.ListFields("exp_custom_subform")
         Dim fileName As String = ""
         If files.Length > 0 Then fileName = Path.GetFileName(files(0))
