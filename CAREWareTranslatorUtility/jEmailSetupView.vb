@@ -1,6 +1,5 @@
 Public Class jEmailSetupView
     Private mSetup As jEmailSetup = Nothing
-    Private mRecipientList As ArrayList = Nothing
     Public Sub New()
 
         ' This call is required by the designer.
@@ -146,13 +145,6 @@ Public Class jEmailSetupView
         ListView1.Refresh()
     End Sub
     Public Function RecipientString() As String
-        Dim result As String = ""
-        If Not IsNothing(Setup.RecipientList) Then
-            For Each item As String In Setup.RecipientList
-                If result <> "" Then result &= ","
-                result &= item
-            Next
-        End If
-        Return result
+        Return Setup.GetRecipientString()
     End Function
 End Class
